@@ -1,0 +1,37 @@
+Imports Microsoft.WindowsCE.Forms
+
+Public Class frmTranslated
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+
+    End Sub
+
+    Private Sub frmTranslated_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        ' Every translation except CHCANJIE is treated as having surrogates, which decides the
+        ' font GetChosenFont returns.
+        Dim hasSurrogates As Boolean = sDictTranslation <> "CHCANJIE"
+
+        Dim f As Font = GetChosenFont(hasSurrogates)
+        With txtTranslated
+            .Font = f
+            .Focus()
+        End With
+    End Sub
+
+    Private Sub mnuCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCopy.Click
+        Dim Str As String = ""
+        With txtTranslated
+            ' With nothing selected the clipboard is left unchanged.
+            If .SelectionLength = 0 Then Exit Sub
+            Str = .Text.Substring(.SelectionStart, .SelectionLength)
+        End With
+        clsClipboard.SetClipboardText(Str)
+    End Sub
+End Class
