@@ -102,13 +102,16 @@ Public Class frmMain
             Cursor.Current = Cursors.WaitCursor
 
             'Get application directory path
-            sAppDirectory = Assembly.GetExecutingAssembly.GetName.CodeBase
+            sAppDirectory = Assembly.GetExecutingAssembly.Location
             sAppDirectory = Path.GetDirectoryName(sAppDirectory)
 
             ' The creation time of this folder is taken as the trial start, so the folder must
             ' exist before the trial check reads it.
             If Not Directory.Exists("\My Documents\SyveNia") Then
                 Directory.CreateDirectory("\My Documents\SyveNia")
+            End If
+            If Not Directory.Exists(sWorkDirectory) Then
+                Directory.CreateDirectory(sWorkDirectory)
             End If
 
             'Set menu items from config
