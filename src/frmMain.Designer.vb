@@ -138,6 +138,7 @@ Partial Class frmMain
         '
         Me.lstFound.Columns.Add(Me.colWord)
         Me.lstFound.FullRowSelect = True
+        Me.lstFound.MultiSelect = False
         Me.lstFound.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.lstFound.Location = New System.Drawing.Point(4, 36)
         Me.lstFound.Size = New System.Drawing.Size(232, 228)
