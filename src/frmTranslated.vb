@@ -30,7 +30,7 @@ Public Class frmTranslated
         With txtTranslated
             ' With nothing selected the clipboard is left unchanged.
             If .SelectionLength = 0 Then Exit Sub
-            Str = .Text.Substring(.SelectionStart, .SelectionLength)
+            Str = .SelectedText
         End With
         clsClipboard.SetClipboardText(Str)
     End Sub
