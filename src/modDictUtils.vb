@@ -755,7 +755,7 @@ Module modDictUtils
 
             ElseIf sWord < sMidWord Then
                 ' Comparing with the cached middle word limits the search to one half.
-                iStart = DoBinarySearch(sWord, 0, iMidRecNo - 1)
+                iStart = DoBinarySearch(sWord, 0, iMidRecNo)
 
             Else
                 iStart = DoBinarySearch(sWord, iMidRecNo + 1, iDictWordCount - 1)
