@@ -59,10 +59,7 @@ Module Harness
     ''' <summary>Starts the program's main window, answering what it opens on the way.</summary>
     Public Function StartMain(Optional ByVal onDialog As Action(Of Form) = Nothing) As frmMain
         Dim frm As New frmMain
-        Answering(Function()
-                      frm.Show()
-                      Return True
-                  End Function, onDialog)
+        Press(AddressOf frm.Show, onDialog)
         Return frm
     End Function
 
@@ -95,10 +92,16 @@ Module Harness
         End Try
     End Function
 
-    ''' <summary>Raises a key press in a control as the keyboard does.</summary>
-    Public Sub PressKey(ByVal ctl As Control, ByVal ch As Char)
-        Dim onKeyPress As MethodInfo = GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance)
-        onKeyPress.Invoke(ctl, New Object() {New KeyPressEventArgs(ch)})
+    Public Sub Press(ByVal work As Action, Optional ByVal onDialog As Action(Of Form) = Nothing)
+        Answering(Function()
+                      work()
+                      Return True
+                  End Function, onDialog)
+    End Sub
+
+    ''' <summary>Raises a control's event as the keyboard or a tap does, e.g. "OnKeyPress".</summary>
+    Public Sub Raise(ByVal ctl As Control, ByVal sOnEvent As String, ByVal e As EventArgs)
+        ctl.GetType().GetMethod(sOnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {e})
     End Sub
 
     ''' <summary>Pumps the message loop for the given time, so the program's timers tick.</summary>

@@ -66,10 +66,7 @@ Public Class StartTests
     <Test>
     Public Sub SettingsAreSavedToConfigAndLoadedBack()
         Dim frm As frmMain = StartMain()
-        Answering(Function()
-                      frm.mnuSettings.PerformClick()
-                      Return True
-                  End Function, Sub(dlg) CType(dlg, frmOptions).nudMaxRows.Value = 35)
+        Press(Sub() frm.mnuSettings.PerformClick(), Sub(dlg) CType(dlg, frmOptions).nudMaxRows.Value = 35)
         SetOption("FONT_NAME", "A & ""B"" <C>")
         frm.Close()
 
@@ -90,10 +87,7 @@ Public Class StartTests
         Dim sDicts As New List(Of String)
         Dim sWords As String = "", sTrial As String = "", iPicture As Integer = 0
 
-        Answering(Function()
-                      frm.mnuAbout.PerformClick()
-                      Return True
-                  End Function, Sub(dlg)
+        Press(Sub() frm.mnuAbout.PerformClick(), Sub(dlg)
                                     Dim abt As frmAbout = CType(dlg, frmAbout)
                                     For Each s As String In abt.lstDicts.Items
                                         sDicts.Add(s)
@@ -114,15 +108,9 @@ Public Class StartTests
         Dim frm As frmMain = StartMain()
         Dim bAboutClosed As Boolean = False
 
-        Answering(Function()
-                      frm.mnuAbout.PerformClick()
-                      Return True
-                  End Function, Sub(dlg)
+        Press(Sub() frm.mnuAbout.PerformClick(), Sub(dlg)
                                     Dim abt As frmAbout = CType(dlg, frmAbout)
-                                    Answering(Function()
-                                                  abt.btnRegister.PerformClick()
-                                                  Return True
-                                              End Function, Sub(reg) reg.Controls(1).Text = "ABCD-1234-EFGH")
+                                    Press(Sub() abt.btnRegister.PerformClick(), Sub(reg) reg.Controls(1).Text = "ABCD-1234-EFGH")
                                     bAboutClosed = Not abt.Visible
                                 End Sub)
 
