@@ -1,6 +1,8 @@
 Imports System.Reflection
 Imports System.Text
 
+<Assembly: Timeout(30000)>
+
 ''' <summary>
 ''' Shared set-up: fresh documents and config folders, CEDICT files, a started main window, and
 ''' the answering of the modal windows (message boxes, dialogs) that the program opens.
@@ -21,6 +23,10 @@ Module Harness
         "中國 中国 [zhong1 guo2] /China/",
         "中文 中文 [zhong1 wen2] /the Chinese language/"})
 
+    Private Declare Function OpenClipboard Lib "coredll.dll" (ByVal hWndNewOwner As IntPtr) As Integer
+    Private Declare Function EmptyClipboard Lib "coredll.dll" () As Integer
+    Private Declare Function CloseClipboard Lib "coredll.dll" () As Integer
+
     Public Messages As New List(Of String)
     Private Answered As New List(Of Form)
 
@@ -35,7 +41,9 @@ Module Harness
             Directory.CreateDirectory(sDir)
         Next
         LoadConfig()
-        clsClipboard.SetClipboardText("")
+        OpenClipboard(IntPtr.Zero)
+        EmptyClipboard()
+        CloseClipboard()
         Messages.Clear()
     End Sub
 
@@ -100,7 +108,7 @@ Module Harness
     End Sub
 
     ''' <summary>Raises a control's event as the keyboard or a tap does, e.g. "OnKeyPress".</summary>
-    Public Sub Raise(ByVal ctl As Control, ByVal sOnEvent As String, ByVal e As EventArgs)
+    Public Sub Raise(ByVal ctl As Object, ByVal sOnEvent As String, ByVal e As EventArgs)
         ctl.GetType().GetMethod(sOnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, New Object() {e})
     End Sub
 

@@ -87,15 +87,16 @@ Public Class StartTests
         Dim sDicts As New List(Of String)
         Dim sWords As String = "", sTrial As String = "", iPicture As Integer = 0
 
-        Press(Sub() frm.mnuAbout.PerformClick(), Sub(dlg)
-                                    Dim abt As frmAbout = CType(dlg, frmAbout)
-                                    For Each s As String In abt.lstDicts.Items
-                                        sDicts.Add(s)
-                                    Next
-                                    sWords = abt.lblNumWords.Text
-                                    sTrial = abt.lblTrialVer.Text
-                                    iPicture = abt.PictureBox1.Image.Width
-                                End Sub)
+        Press(Sub() frm.mnuAbout.PerformClick(),
+              Sub(dlg)
+                  Dim abt As frmAbout = CType(dlg, frmAbout)
+                  For Each s As String In abt.lstDicts.Items
+                      sDicts.Add(s)
+                  Next
+                  sWords = abt.lblNumWords.Text
+                  sTrial = abt.lblTrialVer.Text
+                  iPicture = abt.PictureBox1.Image.Width
+              End Sub)
 
         Assert.That(sDicts, [Is].EqualTo(New String() {"Hanzi - English", "Pinyin - English"}))
         Assert.That(sWords, [Is].EqualTo("Words in dictionary: 8"))
@@ -108,11 +109,12 @@ Public Class StartTests
         Dim frm As frmMain = StartMain()
         Dim bAboutClosed As Boolean = False
 
-        Press(Sub() frm.mnuAbout.PerformClick(), Sub(dlg)
-                                    Dim abt As frmAbout = CType(dlg, frmAbout)
-                                    Press(Sub() abt.btnRegister.PerformClick(), Sub(reg) reg.Controls(1).Text = "ABCD-1234-EFGH")
-                                    bAboutClosed = Not abt.Visible
-                                End Sub)
+        Press(Sub() frm.mnuAbout.PerformClick(),
+              Sub(dlg)
+                  Dim abt As frmAbout = CType(dlg, frmAbout)
+                  Press(Sub() abt.btnRegister.PerformClick(), Sub(reg) reg.Controls(1).Text = "ABCD-1234-EFGH")
+                  bAboutClosed = Not abt.Visible
+              End Sub)
 
         Assert.That(Messages, [Is].EqualTo(New String() {"About...", "Registration"}))
         Assert.That(bAboutClosed, [Is].True)
