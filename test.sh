@@ -16,5 +16,5 @@ fi
 dotnet build tests/LanreNex.Tests.vbproj -v q -nologo
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 export MONO_IOMAP=all
-xvfb-run -a mono "$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe" \
+timeout 900 xvfb-run -a mono "$packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe" \
     tests/bin/Debug/net48/LanreNex.Tests.dll --inprocess --noresult

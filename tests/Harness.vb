@@ -48,7 +48,9 @@ Module Harness
     End Sub
 
     Public Function WriteCedict(ByVal sText As String) As String
-        Dim sFile As String = Path.Combine(Path.GetTempPath(), "lanrenex-cedict.u8")
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "lanrenex-cedict")
+        Directory.CreateDirectory(sDir)
+        Dim sFile As String = Path.Combine(sDir, "cedict.u8")
         File.WriteAllText(sFile, sText, New UTF8Encoding(False))
         Return sFile
     End Function
@@ -86,7 +88,12 @@ Module Harness
                                          Messages.Add(CStr(fText.GetValue(frm)))
                                      Else
                                          Messages.Add(frm.Text)
-                                         If onDialog IsNot Nothing Then onDialog(frm)
+                                         Try
+                                             If onDialog IsNot Nothing Then onDialog(frm)
+                                         Catch ex As Exception
+                                             ' A timer whose tick throws never ticks again under Mono.
+                                             Messages.Add(ex.ToString())
+                                         End Try
                                      End If
                                      If Not frm.IsDisposed AndAlso frm.Visible Then frm.Close()
                                  Next
