@@ -1,19 +1,6 @@
 ''' <summary>The Edit menu, Copy in the translation window, and the font settings (jobs 5, 6, 9).</summary>
-<TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class ClipboardFontTests
-
-    <SetUp>
-    Public Sub SetUp()
-        Reset()
-    End Sub
-
-    <TearDown>
-    Public Sub TearDown()
-        For Each frm As Form In New ArrayList(Application.OpenForms)
-            frm.Close()
-        Next
-        CloseDict()
-    End Sub
+    Inherits ProgramFixture
 
     <Test>
     Public Sub EditMenuCopiesCutsAndPastesTheLookupText()

@@ -1,19 +1,6 @@
 ''' <summary>Import, look up, translations, clear and switching translation (jobs 2, 3, 4, 7, 8).</summary>
-<TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class DictionaryTests
-
-    <SetUp>
-    Public Sub SetUp()
-        Reset()
-    End Sub
-
-    <TearDown>
-    Public Sub TearDown()
-        For Each frm As Form In New ArrayList(Application.OpenForms)
-            frm.Close()
-        Next
-        CloseDict()
-    End Sub
+    Inherits ProgramFixture
 
     Private Function Listed(ByVal sWord As String) As List(Of String)
         Dim al As New List(Of String)

@@ -136,3 +136,21 @@ Module Harness
         Return al
     End Function
 End Module
+
+''' <summary>Each test starts from fresh folders and leaves no window open.</summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public MustInherit Class ProgramFixture
+
+    <SetUp>
+    Public Sub SetUp()
+        Reset()
+    End Sub
+
+    <TearDown>
+    Public Sub TearDown()
+        For Each frm As Form In New ArrayList(Application.OpenForms)
+            frm.Close()
+        Next
+        CloseDict()
+    End Sub
+End Class

@@ -1,19 +1,6 @@
 ''' <summary>Start, config, About, and the licence and trial check (jobs 1, 10, 11, 12).</summary>
-<TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class StartTests
-
-    <SetUp>
-    Public Sub SetUp()
-        Reset()
-    End Sub
-
-    <TearDown>
-    Public Sub TearDown()
-        For Each frm As Form In New ArrayList(Application.OpenForms)
-            frm.Close()
-        Next
-        CloseDict()
-    End Sub
+    Inherits ProgramFixture
 
     <Test>
     Public Sub StartListsTheWordsOfTheDocumentsDictionary()
