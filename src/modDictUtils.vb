@@ -105,10 +105,10 @@ Module modDictUtils
                     If (sTrans = "CHPINYIN") Or (sTrans = "") Then
                         If (iMaxWordLen < sPinyin.Length) Then iMaxWordLen = sPinyin.Length
 
-                        ' A key is merged only when it repeats on consecutive lines. The value
-                        ' then grows as 'hanzi||gloss||hanzi||gloss', the pair layout that
-                        ' GetPrettyTran numbers.
-                        If sLastKey <> sPinyin Then
+                        ' A key that repeats, on any later line, is merged. The value then grows
+                        ' as 'hanzi||gloss||hanzi||gloss', the pair layout that GetPrettyTran
+                        ' numbers.
+                        If htWords.Contains(sPinyin) = False Then
                             alWords.Add(sPinyin)
                             htWords.Item(sPinyin) = sEnglish
                         Else

@@ -85,11 +85,12 @@ Public Class DictionaryTests
 
     <Test>
     Public Sub PinyinDictionaryMergesRepeatedLinesAndSplitsGlosses()
-        Import("CHPINYIN", Sample)
+        Import("CHPINYIN", Sample & vbLf & "號 号 [hao4] /number/")
 
         Dim al As List(Of String) = Listed("")
 
         Assert.That(al(0), [Is].EqualTo("hao3=1. 好/good; well//2. 好/(after a verb) properly/"))
+        Assert.That(al(1), [Is].EqualTo("hao4=1. 好/to be fond of//2. 号/number/"))
         Assert.That(al(2), [Is].EqualTo("ni3 hao3=1. 你好/hello;  hi/"))
         Assert.That(al.Count, [Is].EqualTo(8))
     End Sub
