@@ -103,9 +103,13 @@ Partial Public Class frmImportDict
 
     Private Sub frmImportDict_Closing(ByVal sender As Object, _
                                       ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' Runs on every close, including a cancel before any import.
+        ' Runs on every close, including a cancel before any import. Without a successful
+        ' import the saved translation and its dictionary are put back as well.
         If Not bSuccess Then
             sDictTranslation = sInitialTran
+            SetOption("CUR_TRANS", sInitialTran)
+            CloseDict()
+            OpenDict()
         End If
 
     End Sub

@@ -52,6 +52,7 @@ Public Class DictionaryTests
 
         Press(Sub() imp.ShowDialog(),
               Sub(dlg)
+                  imp.cmbTranslation.SelectedItem = "English - Chinese"
                   imp.dlgChooseFile.FileName = WriteCedict("# CEDICT" & vbLf & "好 好 hao3 /good/")
                   Press(Sub() imp.btnImport.PerformClick(), AddressOf ChooseFile)
                   bStillOpen = imp.Visible
@@ -60,6 +61,8 @@ Public Class DictionaryTests
         Assert.That(bStillOpen, [Is].True)
         Assert.That(Messages, [Is].EqualTo(New String() {"Import CEDICT", "Open", "Error loading dictionary: Invalid CEDICT line 2 - Missing '['"}))
         Assert.That(sDictTranslation, [Is].EqualTo("CHPINYIN"))
+        Assert.That(GetOption("CUR_TRANS"), [Is].EqualTo("CHPINYIN"))
+        Assert.That(fileDict.Name, [Does].EndWith("CHPINYIN.dict"))
     End Sub
 
     <TestCase("", "The file is empty")>
