@@ -74,7 +74,7 @@ Module modDictUtils
 
                     Dim sPinyin As String = sLine.Substring(iBeg + 1, iEnd - iBeg - 1).Trim
                     ' Spaces are removed so 'zhong1 guo2' is stored as the key 'zhong1guo2'.
-                    ' DoBinarySearch strips spaces from the query to match.
+                    ' LookupWord strips spaces from a Pinyin query to match.
                     sPinyin = sPinyin.Replace(" ", "")
                     If Len(sPinyin) = 0 Then Throw New Exception("Invalid CEDICT line " & iLineNo & " - Missing Pinyin")
 
@@ -595,8 +595,9 @@ Module modDictUtils
     Dim dtMid As clsDictWord = Nothing
     Dim sMidWord As String = ""
 
-        ' Keys are stored without spaces, so the query is stripped the same way.
-        sWord = sWord.Replace(" ", "")
+        ' Pinyin keys are stored without spaces, so the query is stripped the same way. English
+        ' keys keep theirs.
+        If sDictTranslation = "CHPINYIN" Then sWord = sWord.Replace(" ", "")
         Do While (iEndRec - iBegRec) > 1
             iMidRec = (iBegRec + iEndRec) \ 2
             dtMid = ReadDictWord(iMidRec)
@@ -743,6 +744,9 @@ Module modDictUtils
             If fileDict Is Nothing Then OpenDict()
 
             Dim iStart As Integer = 0
+
+            ' Stripped as in DoBinarySearch before it is compared with the middle word.
+            If sDictTranslation = "CHPINYIN" Then sWord = sWord.Replace(" ", "")
 
             ' An empty query or an empty dictionary lists from the first record.
             If (Len(sWord) = 0) Or (iDictWordCount = 0) Then

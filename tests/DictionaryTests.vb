@@ -120,6 +120,7 @@ Public Class DictionaryTests
 
         Assert.That(alWords, [Is].EqualTo(New String() {"be fond of", "china", "chinese language", "good", "hello", "hi", "properly", "run", "student", "water", "well"}))
         Assert.That(Listed("run")(0), [Is].EqualTo("run=1. 跑/pao3/"))
+        Assert.That(Listed("chinese l")(0), [Does].StartWith("chinese language="))
     End Sub
 
     <TestCase("a", "hao3")>
@@ -127,6 +128,7 @@ Public Class DictionaryTests
     <TestCase("ni3 hao3", "ni3 hao3")>
     <TestCase("q", "shui3")>
     <TestCase("shui3", "shui3")>
+    <TestCase("shui3 ", "shui3")>
     <TestCase("y", "zhong1 guo2")>
     <TestCase("zz", "zhong1 wen2")>
     Public Sub LookupListsFromTheWordsPlace(ByVal sWord As String, ByVal sFirst As String)
