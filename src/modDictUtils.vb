@@ -345,12 +345,12 @@ Module modDictUtils
                 Dim sFound As String = htWords.Item(sWord)
                 Dim iLen As Integer
 
-                ' Pads by byte count so every record's string encodes to iMaxWordLen bytes; a word
-                ' already that long in characters is written as is. With a one-byte length prefix
-                ' and the Int32 offset this makes iMaxWordLen + 5 bytes per record, as
+                ' Pads by byte count so every record's string encodes to iMaxWordLen bytes; the
+                ' longest word is checked the same way and gets no padding. With a one-byte length
+                ' prefix and the Int32 offset this makes iMaxWordLen + 5 bytes per record, as
                 ' GetRecOffset assumes. The prefix stays one byte only while the padded length is
                 ' below 128.
-                If sWord.Length < iMaxWordLen Then
+                If sWord.Length <= iMaxWordLen Then
                     iLen = Encoding.UTF8.GetEncoder().GetByteCount(sWord.ToCharArray, 0, Len(sWord), True)
                     If (iMaxWordLen < iLen) Then Throw New Exception("Word '" & sWord & "' is larger than buffer")
                     ' Outside CHCANJIE the byte count must equal the character count, or the

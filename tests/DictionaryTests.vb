@@ -72,6 +72,7 @@ Public Class DictionaryTests
     <TestCase("# CEDICT" & vbLf & "好  [hao3] /good/", "Invalid CEDICT line 2 - Missing Hanzi")>
     <TestCase("# CEDICT" & vbLf & "好 好 [ ] /good/", "Invalid CEDICT line 2 - Missing Pinyin")>
     <TestCase("# CEDICT" & vbLf & "好 好 [hao3]", "Invalid CEDICT line 2 - Missing english translation")>
+    <TestCase("# CEDICT" & vbLf & "綠 绿 [lü4] /green/", "Word 'lü4' is larger than buffer")>
     Public Sub ImportRejectsABadFile(ByVal sText As String, ByVal sError As String)
         Assert.That(Import("CHPINYIN", sText), [Is].False)
         Assert.That(Messages, [Is].EqualTo(New String() {"Error loading dictionary: " & sError}))
