@@ -74,9 +74,8 @@ Public Class clsFonts
 
             hFontList = FontList_Create()
             If (hFontList.Equals(IntPtr.Zero)) Then
-                ' Exit Function returns Nothing here, not the list, so callers must handle
-                ' Nothing.
-                Exit Function
+                ' The list still holds the Tahoma default.
+                Return alAvlFonts
             End If
 
             ' Drops the Tahoma default, so only fonts reported by the DLL remain.
@@ -214,12 +213,14 @@ Public Class clsClipboard
         ' The clipboard must be emptied to take ownership before SetClipboardData.
         iRet = EmptyClipboard()
         If iRet = 0 Then
+            clsCore.FreeHLocal(hMem)
             CloseClipboard()
             Return False
         End If
 
         ' Once SetClipboardData succeeds, the system owns hMem and it must not be freed here.
         If (SetClipboardData(ClipboardFormats.UnicodeText, hMem).Equals(IntPtr.Zero)) Then
+            clsCore.FreeHLocal(hMem)
             CloseClipboard()
             Return False
         End If
