@@ -55,6 +55,7 @@ Module modOptions
         ' A file with no usable options leaves the table empty, so each GetOption call reads the
         ' file again.
         If htOptions.Count > 0 Then Exit Sub
+        Dim reader As XmlTextReader = Nothing
         Try
             If Not IO.File.Exists(sWorkDirectory & "\config.xml") Then
                 ' These defaults stay in memory only until SaveConfig runs.
@@ -73,7 +74,7 @@ Module modOptions
                 Exit Sub
             End If
 
-            Dim reader As New XmlTextReader(sWorkDirectory & "\config.xml")
+            reader = New XmlTextReader(sWorkDirectory & "\config.xml")
             Dim sName, sValue As String
             Do While Not reader.EOF
                 If reader.Read = False Then Exit Do
@@ -89,6 +90,8 @@ Module modOptions
             Loop
             reader.Close()
         Catch err As Exception
+            ' A file that fails to parse is closed too, so SaveConfig can overwrite it.
+            If Not (reader Is Nothing) Then reader.Close()
             MsgBox("Error loading config: " & err.Message)
         End Try
     End Sub
