@@ -491,6 +491,7 @@ Module modDictUtils
     ''' <summary>
     ''' Opens the .dict/.tran pair for CUR_TRANS, creating header-only files when they are missing,
     ''' and caches the middle word for LookupWord. Does nothing while a dictionary is already open.
+    ''' A pair with a bad ID or version is closed again before the error is thrown.
     ''' </summary>
     Public Sub OpenDict()
         If Not (fileDict Is Nothing) Then Return
@@ -528,9 +529,9 @@ Module modDictUtils
         End If
 
         With modGlobals.dictReader
-            If CStr(.ReadChars(2)) <> sDictID Then Throw New Exception("Invalid dictionary file!")
+            If CStr(.ReadChars(2)) <> sDictID Then CloseDict() : Throw New Exception("Invalid dictionary file!")
             iVersion = .ReadInt32
-            If iVersion <> iDictVer Then Throw New Exception("Invalid dictionary version: " & CStr(iVersion))
+            If iVersion <> iDictVer Then CloseDict() : Throw New Exception("Invalid dictionary version: " & CStr(iVersion))
             iDictWordCount = .ReadInt32
             iDictWordLen = .ReadInt32
 
@@ -554,9 +555,9 @@ Module modDictUtils
         End If
 
         With modGlobals.tranReader
-            If CStr(.ReadChars(2)) <> sDictID Then Throw New Exception("Invalid translation file!")
+            If CStr(.ReadChars(2)) <> sDictID Then CloseDict() : Throw New Exception("Invalid translation file!")
             iVersion = .ReadInt32
-            If iVersion <> iDictVer Then Throw New Exception("Invalid translation version: " & CStr(iVersion))
+            If iVersion <> iDictVer Then CloseDict() : Throw New Exception("Invalid translation version: " & CStr(iVersion))
         End With
 
         ' The middle word is cached so LookupWord can pick a half before searching.
