@@ -21,7 +21,6 @@ Module modDictUtils
         Dim htWords As New Hashtable
         Dim alWords As New ArrayList
         Dim sWord As String
-        Dim sLastKey As String
         Dim sLine As String
         Dim sRec() As String
         Dim iMaxWordLen As Integer = 0
@@ -29,8 +28,8 @@ Module modDictUtils
         Dim iLineNo As Integer = 0
         Dim iPcent As Integer
         Dim iLastPcent As Integer = 0
-        Dim iStart As Date = Date.Now
-        Dim iDone As Date
+        Dim dtStart As Date = Date.Now
+        Dim dtDone As Date
 
         Try
             fsDict = New FileStream(sFileName, FileMode.Open)
@@ -57,7 +56,6 @@ Module modDictUtils
 
             sLine = srRead.ReadLine
             iLineNo = 2
-            sLastKey = ""
             Do While Not sLine Is Nothing
                 If Len(sLine) > 0 Then
                     Dim iBeg As Integer = sLine.IndexOf("["c)
@@ -132,7 +130,6 @@ Module modDictUtils
                             End If
                         Next
                     End If
-                    sLastKey = sPinyin
                 End If
 
                 If (Not (pBar Is Nothing)) AndAlso (fsDict.Length > 0) Then
@@ -153,9 +150,9 @@ Module modDictUtils
             Loop
 
             If Not (pBar Is Nothing) Then pBar.Value = pBar.Maximum
-            iDone = Date.Now
+            dtDone = Date.Now
 
-            lbl.Text = CStr(iLineNo - 1) & " lines imported in " & CStr(DateDiff(DateInterval.Second, iStart, iDone)) & " seconds!"
+            lbl.Text = CStr(iLineNo - 1) & " lines imported in " & CStr(DateDiff(DateInterval.Second, dtStart, dtDone)) & " seconds!"
             Application.DoEvents()
 
             fsDict.Close()
@@ -277,8 +274,8 @@ Module modDictUtils
     Private Sub WriteOutFile(ByRef htWords As Hashtable, ByRef alWords As ArrayList, ByVal iMaxWordLen As Integer, ByRef pBar As ProgressBar, ByRef lbl As Windows.Forms.Label)
         Dim fsDict As FileStream = Nothing
         Dim fsTran As FileStream = Nothing
-        Dim iStart As Date = Date.Now
-        Dim iDone As Date
+        Dim dtStart As Date = Date.Now
+        Dim dtDone As Date
 
         Try
             If Not (pBar Is Nothing) Then
@@ -288,7 +285,6 @@ Module modDictUtils
             End If
 
             ' first sort the dictionary
-            Dim sTrans As String = sDictTranslation
             Dim sDictFile As String = sDictDirectory & "\" & sDictTranslation & ".dict"
             Dim sTranFile As String = sDictDirectory & "\" & sDictTranslation & ".tran"
             Dim iTotWords As Integer
@@ -389,10 +385,10 @@ Module modDictUtils
             fsTran.Flush()
             fsTran.Close()
             fsTran = Nothing
-            iDone = Date.Now
+            dtDone = Date.Now
 
             ' spit out to user how this went
-            lbl.Text = CStr(iTotWords) & " words exported in " & CStr(DateDiff(DateInterval.Second, iStart, iDone)) & " seconds!"
+            lbl.Text = CStr(iTotWords) & " words exported in " & CStr(DateDiff(DateInterval.Second, dtStart, dtDone)) & " seconds!"
             Application.DoEvents()
 
             htWords.Clear()
@@ -643,29 +639,29 @@ Module modDictUtils
                 Return sPretty
             End If
 
-            Dim sWhat As String = sTran.Substring(0, iBar)
+            Dim sHead As String = sTran.Substring(0, iBar)
             sTran = sTran.Substring(iBar + 2)
             ' In CHCANJIE the head part is Pinyin; in ENCHINES the second part is.
-            If sDictTranslation = "CHCANJIE" Then sWhat = GetPrettyPinyin(sWhat)
+            If sDictTranslation = "CHCANJIE" Then sHead = GetPrettyPinyin(sHead)
 
-            sPretty &= CStr(iNo) & ". " & sWhat & vbCrLf
+            sPretty &= CStr(iNo) & ". " & sHead & vbCrLf
             iBar = sTran.IndexOf("||")
 
             If iBar < 0 Then
-                Dim sWhatever As String = sTran.Replace("|", "; ")
+                Dim sGloss As String = sTran.Replace("|", "; ")
 
-                If sDictTranslation = "ENCHINES" Then sWhatever = GetPrettyPinyin(sWhatever)
+                If sDictTranslation = "ENCHINES" Then sGloss = GetPrettyPinyin(sGloss)
 
                 sTran = ""
-                sPretty &= sWhatever & vbCrLf
+                sPretty &= sGloss & vbCrLf
 
             Else
-                Dim sWhatever As String = sTran.Substring(0, iBar).Replace("|", "; ")
+                Dim sGloss As String = sTran.Substring(0, iBar).Replace("|", "; ")
 
-                If sDictTranslation = "ENCHINES" Then sWhatever = GetPrettyPinyin(sWhatever)
+                If sDictTranslation = "ENCHINES" Then sGloss = GetPrettyPinyin(sGloss)
 
                 sTran = sTran.Substring(iBar + 2)
-                sPretty &= sWhatever & vbCrLf & vbCrLf
+                sPretty &= sGloss & vbCrLf & vbCrLf
 
             End If
 
@@ -679,10 +675,7 @@ Module modDictUtils
     ''' Adds a space after each tone digit, so 'zhong1guo2' becomes 'zhong1 guo2'.
     ''' </summary>
     Private Function GetPrettyPinyin(ByVal sWord As String) As String
-    Dim sPretty As String
-
-        sPretty = sWord.Replace("1", "1 ").Replace("2", "2 ").Replace("3", "3 ").Replace("4", "4 ").Replace("5", "5 ").Trim()
-        Return sPretty
+        Return sWord.Replace("1", "1 ").Replace("2", "2 ").Replace("3", "3 ").Replace("4", "4 ").Replace("5", "5 ").Trim()
     End Function
 
     ''' <summary>
