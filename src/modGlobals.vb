@@ -75,19 +75,19 @@ Module modGlobals
 
     Public Function GetChosenFont(ByVal bCjFont As Boolean) As Font
         Dim sFontName As String = ""
-        Dim iFontSize As Single = 0
+        Dim sngFontSize As Single = 0
 
         If bCjFont Then
             sFontName = GetOption("FONT_NAME_CJ", "Tahoma")
             ' The stored text is converted to Single implicitly. A value that isn't numeric throws
             ' here.
-            iFontSize = GetOption("FONT_SIZE_CJ", "12")
+            sngFontSize = GetOption("FONT_SIZE_CJ", "12")
         Else
             sFontName = GetOption("FONT_NAME", "Tahoma")
-            iFontSize = GetOption("FONT_SIZE", "12")
+            sngFontSize = GetOption("FONT_SIZE", "12")
         End If
 
-        Return New Font(sFontName, iFontSize, FontStyle.Regular)
+        Return New Font(sFontName, sngFontSize, FontStyle.Regular)
     End Function
 
 End Module

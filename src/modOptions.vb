@@ -99,18 +99,18 @@ Module modOptions
     Public Sub SaveConfig()
         Try
             Dim xml As New XmlDocument
-            Dim doc As Object = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbCrLf & "<config> " & vbCrLf
+            Dim sXml As String = "<?xml version=""1.0"" encoding=""UTF-8""?>" & vbCrLf & "<config> " & vbCrLf
             Dim sName, sValue As String
             For Each sName In htOptions.Keys
                 sValue = CStr(htOptions(sName))
                 If Len(sName) > 0 And Len(sValue) > 0 Then
-                    doc &= "  <option name=""" & EscapeAttr(sName) & """ value=""" & EscapeAttr(sValue) & """/>"
+                    sXml &= "  <option name=""" & EscapeAttr(sName) & """ value=""" & EscapeAttr(sValue) & """/>"
                 End If
             Next
-            doc &= "</config>"
+            sXml &= "</config>"
             ' Parsing the built text first makes malformed output fail here, inside the Try,
             ' before the file is overwritten.
-            xml.LoadXml(doc)
+            xml.LoadXml(sXml)
             xml.Save(sWorkDirectory & "\config.xml")
 
         Catch err As Exception
