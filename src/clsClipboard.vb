@@ -116,18 +116,16 @@ Public Class clsCore
     Private Declare Function LocalAlloc Lib "coredll.dll" (ByVal uFlags As Integer, ByVal Bytes As Integer) As IntPtr
     Private Declare Function LocalFree Lib "coredll.dll" (ByVal hMem As IntPtr) As IntPtr
 
-    Const GMEM_FIXED As Integer = 0
+    Const LMEM_FIXED As Integer = 0
     Const LMEM_ZEROINIT As Integer = &H40
     ''' <summary>
     ''' Fixed, zero-filled memory, so the returned handle is also a usable pointer.
     ''' </summary>
-    Const LPTR As Integer = (LMEM_ZEROINIT + GMEM_FIXED)
+    Const LPTR As Integer = (LMEM_ZEROINIT + LMEM_FIXED)
 
     ' Allocate local memory and return handle to memory
     Public Shared Function AllocHLocal(ByVal iBytes As Integer) As IntPtr
-        Dim CopyPtr As IntPtr
-        CopyPtr = LocalAlloc(LPTR, iBytes)
-        Return CopyPtr
+        Return LocalAlloc(LPTR, iBytes)
     End Function
 
     ' Free local memory using passed in memory handle
