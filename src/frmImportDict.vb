@@ -55,7 +55,7 @@ Partial Public Class frmImportDict
             sDictTranslation = GetTranslationName(CStr(cmbTranslation.SelectedItem))
             SetOption("CUR_TRANS", sDictTranslation)
             'Call the routine to read the cedict file into our Dict object
-            'then save the result as a .rpn file
+            'then save the result as .dict and .tran files
             Me.ControlBox = False
             Me.cmbTranslation.Enabled = False
             Me.btnImport.Enabled = False
@@ -84,8 +84,8 @@ Partial Public Class frmImportDict
                         ' The translation just imported is skipped, so only the other
                         ' dictionaries' .dict and .tran files are deleted.
                         If sDict <> sDictTranslation Then
-                            Dim sTranDescFile As String = sDictDirectory & "\" & sDict & ".dict"
-                            File.Delete(sTranDescFile)
+                            Dim sDictFile As String = sDictDirectory & "\" & sDict & ".dict"
+                            File.Delete(sDictFile)
                             Dim sTranFile As String = sDictDirectory & "\" & sDict & ".tran"
                             File.Delete(sTranFile)
                         End If

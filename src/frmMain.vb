@@ -243,7 +243,7 @@ Public Class frmMain
 
         Try
             Dim sWord As String = txtLookup.Text
-            Dim iWord As ListViewItem
+            Dim itWord As ListViewItem
 
             ' Canjie entries are compared exactly as typed. All other translations are matched in
             ' lower case.
@@ -287,8 +287,6 @@ Public Class frmMain
                 Next
             End If
 
-            Dim iLBound As Integer
-
             If Not bScrolled Then
                 'Repopulate word list from dict file
                 alWords = LookupWord(sWord)
@@ -300,8 +298,8 @@ Public Class frmMain
                     .Items.Clear()
 
                     For Each word As clsDictWord In alWords
-                        iWord = New ListViewItem(word.sWord)
-                        .Items.Add(iWord)
+                        itWord = New ListViewItem(word.sWord)
+                        .Items.Add(itWord)
                     Next
 
                     .EndUpdate()
@@ -310,9 +308,8 @@ Public Class frmMain
                     Cursor.Current = Cursors.Default
 
                     If alWords.Count > 0 Then
-                        iLBound = 0
                         Dim item As ListViewItem
-                        item = .Items.Item(iLBound)
+                        item = .Items.Item(0)
                         item.Selected = True
                     End If
                 End With
