@@ -43,7 +43,7 @@ Public Class frmAbout
         iMajorVer = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Major
         iMinorVer = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.Minor
         ' Appends to the designer text "Version ", so version 1.2 shows "Version 1.2".
-        lblVersion.Text &= CInt(iMajorVer) & "." & CInt(iMinorVer)
+        lblVersion.Text &= iMajorVer & "." & iMinorVer
         ' Display list of available dictionaries
         alDicts = GetAvlDictFiles()
         For Each f As String In alDicts
@@ -53,7 +53,7 @@ Public Class frmAbout
         ' Display current selected translation
         lblCurTrans.Text &= GetTranslationDesc(sDictTranslation)
         ' Display number of words in dictionary
-        lblNumWords.Text &= CInt(iDictWordCount)
+        lblNumWords.Text &= iDictWordCount
         ' Display registration information if it's trial version
         If (IsRKOk(btRpn) = False) Then
             ' The trial lasts 30 days; with 12 days expired the label reads "18 days left".

@@ -14,11 +14,11 @@ Public Class frmTranslated
 
     Private Sub frmTranslated_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        ' Every translation except CHCANJIE is treated as having surrogates, which decides the
-        ' font GetChosenFont returns.
-        Dim hasSurrogates As Boolean = sDictTranslation <> "CHCANJIE"
+        ' Every translation except CHCANJIE shows Hanzi in its translations, so it takes the CJ
+        ' font.
+        Dim bCjFont As Boolean = sDictTranslation <> "CHCANJIE"
 
-        Dim f As Font = GetChosenFont(hasSurrogates)
+        Dim f As Font = GetChosenFont(bCjFont)
         With txtTranslated
             .Font = f
             .Focus()
@@ -26,12 +26,12 @@ Public Class frmTranslated
     End Sub
 
     Private Sub mnuCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCopy.Click
-        Dim Str As String = ""
+        Dim sSelected As String = ""
         With txtTranslated
             ' With nothing selected the clipboard is left unchanged.
             If .SelectionLength = 0 Then Exit Sub
-            Str = .SelectedText
+            sSelected = .SelectedText
         End With
-        clsClipboard.SetClipboardText(Str)
+        clsClipboard.SetClipboardText(sSelected)
     End Sub
 End Class
